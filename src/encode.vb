@@ -43,11 +43,14 @@ Public Class encode
         fp = Form1.RichTextBox1.GetFirstCharIndexFromLine(line)
         Dim ep As Integer
         ep = Form1.RichTextBox1.GetFirstCharIndexFromLine(line + 1)
+        ' An earlier selection is cleared first: Mono's editor can otherwise return an empty one.
+        Form1.RichTextBox1.DeselectAll()
         Form1.RichTextBox1.Select(fp, ep - fp)
         ' The selection runs to the start of the next line, so the text keeps its line break. That
         ' is why callers strip one character more than the closing bracket or quote. The editor's
         ' selection changes as a side effect.
-        copyline = Form1.RichTextBox1.SelectedText
+        ' An editor that keeps vbCrLf, like Mono's, gives a break of two characters: it becomes one.
+        copyline = Form1.RichTextBox1.SelectedText.Replace(vbCrLf, vbLf)
     End Function
     Public Shared Sub wr_entry(ByVal entry As String, ByVal wr As IO.FileStream)
         Dim length As Integer
