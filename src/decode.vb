@@ -5,14 +5,18 @@ Public Class decode
       Dim rd As New FileStream(file, FileMode.Open)
       Dim end_pos As Int32
       ' The first 8 bytes of the file are skipped as a header.
-      rd.Position = 8
-      Do
-         rd_entry(rd)
-         ' The loop ends only when the position lands exactly on the end of the file.
-         end_pos = rd.Length - rd.Position
-      Loop While end_pos <> 0
-      Form1.RichTextBox1.AppendText("#end" & vbCrLf)
-      rd.Close()
+      Try
+         rd.Position = 8
+         Do
+            rd_entry(rd)
+            ' The loop ends when the position reaches the end of the file, or passes it where the
+            ' last record's length runs beyond a truncated file.
+            end_pos = rd.Length - rd.Position
+         Loop While end_pos > 0
+         Form1.RichTextBox1.AppendText("#end" & vbCrLf)
+      Finally
+         rd.Close()
+      End Try
       MsgBox("fertig")
    End Sub
 

@@ -9,34 +9,37 @@ Public Class encode
         Dim entry As String
         line = 0
         Dim val As Integer
-        fa.Position = 0
-        fa.WriteByte(&HB2)
-        fa.WriteByte(&H74)
-        fa.WriteByte(&H83)
-        fa.WriteByte(&H1D)
-        ' Records start at offset 8. Bytes 4 to 7 are filled in once every record is written.
-        fa.Position = 8
-        Do
-            entry = copyline(line)
-            line += 1
+        Try
+            fa.Position = 0
+            fa.WriteByte(&HB2)
+            fa.WriteByte(&H74)
+            fa.WriteByte(&H83)
+            fa.WriteByte(&H1D)
+            ' Records start at offset 8. Bytes 4 to 7 are filled in once every record is written.
+            fa.Position = 8
+            Do
+                entry = copyline(line)
+                line += 1
 
-            wr_entry(entry, fa)
-        Loop Until (entry.StartsWith("#end"))
-        ' Bytes 4 to 7 receive the total file size, least significant byte first. Example: a
-        ' 300-byte file gets 2C 01 00 00.
-        val = fa.Position
-        fa.Position = 4
-        fa.WriteByte(val And &HFF)
-        val = val And Not &HFF
-        val = val / &H100
-        fa.WriteByte(val And &HFF)
-        val = val And Not &HFF
-        val = val / &H100
-        fa.WriteByte(val And &HFF)
-        val = val And Not &HFF
-        val = val / &H100
-        fa.WriteByte(val And &HFF)
-        fa.Close()
+                wr_entry(entry, fa)
+            Loop Until (entry.StartsWith("#end"))
+            ' Bytes 4 to 7 receive the total file size, least significant byte first. Example: a
+            ' 300-byte file gets 2C 01 00 00.
+            val = fa.Position
+            fa.Position = 4
+            fa.WriteByte(val And &HFF)
+            val = val And Not &HFF
+            val = val / &H100
+            fa.WriteByte(val And &HFF)
+            val = val And Not &HFF
+            val = val / &H100
+            fa.WriteByte(val And &HFF)
+            val = val And Not &HFF
+            val = val / &H100
+            fa.WriteByte(val And &HFF)
+        Finally
+            fa.Close()
+        End Try
     End Sub
     Public Shared Function copyline(ByVal line As Integer) As String
         Dim fp As Integer
@@ -173,6 +176,9 @@ secondpart:
                 vtype = 4
                 valuestr = valuestr.Remove(valuestr.Length - 1, 1)
                 valuestr = valuestr.Remove(0, 6)
+                ' A value that is not eight hex digits is shown as a faulty line and gets no record,
+                ' so that the records after it keep their place.
+                If valuestr.Length <> 8 OrElse Not UInt32.TryParse(valuestr, Globalization.NumberStyles.AllowHexSpecifier, Nothing, Nothing) Then MsgBox("Fehler zeile:" & line - 1) : Exit Sub
                 length = keystr.Length * 2 + 12
                 offset = keystr.Length + 1
                 value_offset = (valuestr.Length + 1) * 2
@@ -185,7 +191,6 @@ secondpart:
                     write_word(Asc(keystr(i)), wr)
                 Next
                 write_word(0, wr)
-                If valuestr.Length <> 8 Then MsgBox("Fehler zeile:" & line - 1) : Exit Sub
 
                 Try
                     ' The low four hex digits go out first, so "dword:12345678" is stored as 78 56

@@ -36,12 +36,16 @@ Public Class EncodeTests
     End Sub
 
     <Fact>
-    Public Sub wr_entry_DwordOfWrongLengthShowsTheLine()
+    Public Sub wr_entry_DwordThatIsNotEightHexDigitsShowsTheLineAndGetsNoRecord()
         Dim file = Sample.Write({})
-        Sample.Editor().Text = "[HKEY_CURRENT_USER\Foo]" & vbCrLf & """Num""=dword:123" & vbCrLf & "#end" & vbCrLf
+        Sample.Editor().Text = String.Join(vbCrLf,
+            "[HKEY_CURRENT_USER\Foo]", """Num""=dword:zzzzzzzz", """Short""=dword:123", """Name""=""abc""", "#end", "")
 
         Dim shown = Sample.Boxes(Sub() encode.b(file))
 
-        Assert.Equal({"Fehler zeile:1"}, shown)
+        Assert.Equal({"Fehler zeile:1", "Fehler zeile:2"}, shown)
+        Assert.Equal(Sample.Parse("B2 74 83 1D 34 00 00 00",
+            "0C 00 01 00 01 00 04 00 46 00 6F 00 6F 00 00 00",
+            "18 00 02 00 01 00 05 00 08 00 4E 00 61 00 6D 00 65 00 00 00 61 00 62 00 63 00 00 00"), IO.File.ReadAllBytes(file))
     End Sub
 End Class
