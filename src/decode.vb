@@ -1,7 +1,7 @@
 Imports System
 Imports System.IO
 Public Class decode
-   Public Shared Sub a(ByVal file As String)
+   Public Shared Sub read_file(ByVal file As String)
       Dim rd As New FileStream(file, FileMode.Open)
       Dim end_pos As Int32
       ' The first 8 bytes of the file are skipped as a header.

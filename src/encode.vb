@@ -4,7 +4,7 @@
 ''' </summary>
 Public Class encode
     Shared line As Integer
-    Public Shared Sub b(ByVal file As String)
+    Public Shared Sub write_file(ByVal file As String)
         Dim fa As New IO.FileStream(file, IO.FileMode.Create)
         Dim entry As String
         line = 0
@@ -145,8 +145,8 @@ secondpart:
                 write_word(0, wr)
 
             Case "h"
-                ' line was already advanced in b, so line - 1 is the zero-based index of this
-                ' entry's line. Processing continues after the message.
+                ' line was already advanced in write_file, so line - 1 is the zero-based index of
+                ' this entry's line. Processing continues after the message.
                 If valuestr.StartsWith("hex:") <> True Then MsgBox("Fehler zeile:" & line - 1)
                 vtype = 3
                 ' Only the line break is stripped, since hex and dword values have no closing

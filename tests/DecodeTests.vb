@@ -2,11 +2,11 @@ Imports Xunit
 
 Public Class DecodeTests
     <Fact>
-    Public Sub a_ShowsEachKeyAndValueEndingInEnd()
+    Public Sub read_file_ShowsEachKeyAndValueEndingInEnd()
         Dim file = Sample.Write(Sample.Bytes)
         Dim editor = Sample.Editor()
 
-        Dim shown = Sample.Boxes(Sub() decode.a(file))
+        Dim shown = Sample.Boxes(Sub() decode.read_file(file))
 
         Assert.Equal({"fertig"}, shown)
         Assert.Equal(String.Join(vbLf,
@@ -32,7 +32,7 @@ Public Class DecodeTests
             "08 00 01 00 07 00 02 00 42 00 00 00"))
         Dim editor = Sample.Editor()
 
-        Dim shown = Sample.Boxes(Sub() decode.a(file))
+        Dim shown = Sample.Boxes(Sub() decode.read_file(file))
 
         Assert.Equal({"unbekannter HKEY", "unbekannter HKEY", "fertig"}, shown)
         Assert.Equal("""A"" ????????????????????????????????????????????????????????? " & vbLf & "B]" & vbLf & "#end" & vbLf,

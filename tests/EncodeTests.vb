@@ -2,7 +2,7 @@ Imports Xunit
 
 Public Class EncodeTests
     <Fact>
-    Public Sub b_WritesARecordForEachKeyAndValueLine()
+    Public Sub write_file_WritesARecordForEachKeyAndValueLine()
         Dim file = Sample.Write({})
         Sample.Editor().Text = String.Join(vbCrLf,
             "[HKEY_LOCAL_MACHINE\Software\Test]",
@@ -18,19 +18,19 @@ Public Class EncodeTests
             "[HKEY_CLASSES_ROOT\.txt]",
             "#end", "")
 
-        encode.b(file)
+        encode.write_file(file)
 
         Assert.Equal(Sample.Bytes, IO.File.ReadAllBytes(file))
     End Sub
 
     <Fact>
-    Public Sub b_GivesBackTheBytesThatDecodeRead()
+    Public Sub write_file_GivesBackTheBytesThatDecodeRead()
         Dim file = Sample.Write(Sample.Bytes)
         Dim copy = Sample.Write({})
         Sample.Editor()
 
-        Sample.Boxes(Sub() decode.a(file))
-        encode.b(copy)
+        Sample.Boxes(Sub() decode.read_file(file))
+        encode.write_file(copy)
 
         Assert.Equal(Sample.Bytes, IO.File.ReadAllBytes(copy))
     End Sub
@@ -41,7 +41,7 @@ Public Class EncodeTests
         Sample.Editor().Text = String.Join(vbCrLf,
             "[HKEY_CURRENT_USER\Foo]", """Num""=dword:zzzzzzzz", """Short""=dword:123", """Name""=""abc""", "#end", "")
 
-        Dim shown = Sample.Boxes(Sub() encode.b(file))
+        Dim shown = Sample.Boxes(Sub() encode.write_file(file))
 
         Assert.Equal({"Fehler zeile:1", "Fehler zeile:2"}, shown)
         Assert.Equal(Sample.Parse("B2 74 83 1D 34 00 00 00",
