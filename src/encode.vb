@@ -5,40 +5,40 @@
 Public Class encode
     Shared line As Integer
     Public Shared Sub write_file(ByVal file As String)
-        Dim fa As New IO.FileStream(file, IO.FileMode.Create)
+        Dim wr As New IO.FileStream(file, IO.FileMode.Create)
         Dim entry As String
         line = 0
         Dim val As Integer
         Try
-            fa.Position = 0
-            fa.WriteByte(&HB2)
-            fa.WriteByte(&H74)
-            fa.WriteByte(&H83)
-            fa.WriteByte(&H1D)
+            wr.Position = 0
+            wr.WriteByte(&HB2)
+            wr.WriteByte(&H74)
+            wr.WriteByte(&H83)
+            wr.WriteByte(&H1D)
             ' Records start at offset 8. Bytes 4 to 7 are filled in once every record is written.
-            fa.Position = 8
+            wr.Position = 8
             Do
                 entry = copyline(line)
                 line += 1
 
-                wr_entry(entry, fa)
+                wr_entry(entry, wr)
             Loop Until (entry.StartsWith("#end"))
             ' Bytes 4 to 7 receive the total file size, least significant byte first. Example: a
             ' 300-byte file gets 2C 01 00 00.
-            val = fa.Position
-            fa.Position = 4
-            fa.WriteByte(val And &HFF)
+            val = wr.Position
+            wr.Position = 4
+            wr.WriteByte(val And &HFF)
             val = val And Not &HFF
             val = val / &H100
-            fa.WriteByte(val And &HFF)
+            wr.WriteByte(val And &HFF)
             val = val And Not &HFF
             val = val / &H100
-            fa.WriteByte(val And &HFF)
+            wr.WriteByte(val And &HFF)
             val = val And Not &HFF
             val = val / &H100
-            fa.WriteByte(val And &HFF)
+            wr.WriteByte(val And &HFF)
         Finally
-            fa.Close()
+            wr.Close()
         End Try
     End Sub
     Public Shared Function copyline(ByVal line As Integer) As String
