@@ -3,7 +3,6 @@ Imports System.IO
 Public Class decode
    Public Shared Sub read_file(ByVal file As String)
       Dim rd As New FileStream(file, FileMode.Open)
-      Dim end_pos As Int32
       ' The first 8 bytes of the file are skipped as a header.
       Try
          rd.Position = 8
@@ -11,8 +10,7 @@ Public Class decode
             rd_entry(rd)
             ' The loop ends when the position reaches the end of the file, or passes it where the
             ' last record's length runs beyond a truncated file.
-            end_pos = rd.Length - rd.Position
-         Loop While end_pos > 0
+         Loop While rd.Length - rd.Position > 0
          Form1.RichTextBox1.AppendText("#end" & vbCrLf)
       Finally
          rd.Close()
@@ -28,8 +26,6 @@ Public Class decode
       Dim wert_len As Int32
       Dim i As Integer
       Dim neg_offset As Integer
-      Dim slen As Int32
-      Dim tmp_i As Integer
       Dim tmp_w As Integer
 
       Dim pos As Integer
@@ -151,9 +147,7 @@ Public Class decode
       Return res
    End Function
    Public Shared Function read_byte(ByVal rd As FileStream) As String
-      Dim res As String
-      res = Hex(rd.ReadByte).PadLeft(2, "0")
-      Return res
+      Return Hex(rd.ReadByte).PadLeft(2, "0")
    End Function
    ''' <summary>
    ''' The bytes come low first, so the text is big-endian hex. For example, bytes 78 56 34 12 give

@@ -58,7 +58,6 @@ Public Class encode
     Public Shared Sub wr_entry(ByVal entry As String, ByVal wr As IO.FileStream)
         Dim length As Integer
         Dim rc As Integer
-        Dim length2 As Integer
         Dim offset As Integer
         Dim value_offset As Integer
         Dim vtype As Integer
